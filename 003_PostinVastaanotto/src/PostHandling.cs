@@ -688,6 +688,8 @@ namespace PostinVastaanotto
                 // SelectedItem is null when the combo is empty, and the resulting exception goes
                 // to the same message box.
                 send.SendEmail(FirstCodeCombo.SelectedItem.ToString(), rec);
+                // The mailed parcel leaves the Pakettikoodi list.
+                DataRefresh();
             }
             catch (Exception ex)
             {
@@ -873,6 +875,7 @@ namespace PostinVastaanotto
                 args[2] = FirstClaimText.Text;
                 parser.ParseClaimed(args);
                 UpdateUnClaimed();
+                DataRefresh();
             }
         }
         
