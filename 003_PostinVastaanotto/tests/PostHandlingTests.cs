@@ -4,7 +4,6 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Threading;
 using System.Windows.Forms;
 using System.Xml.Linq;
 using PostinVastaanotto;
@@ -163,8 +162,9 @@ public class PostHandlingTests : IDisposable
     {
         Open();
         string ldap = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/ldap/start-slapd.sh"));
-        Process.Start("kill", File.ReadAllText("/tmp/postroom-ldap/slapd.pid").Trim()).WaitForExit();
-        Thread.Sleep(500);
+        Process slapd = Process.GetProcessById(int.Parse(File.ReadAllText("/tmp/postroom-ldap/slapd.pid")));
+        slapd.Kill();
+        slapd.WaitForExit(5000);
         try
         {
             Search("Ma", "Virta");
@@ -238,7 +238,7 @@ public class PostHandlingTests : IDisposable
     }
 
     [Fact]
-    public void ClaimingOnTheUnclaimedTabRemovesTheMailedParcel()
+    public void ClaimingOnTheUnclaimedTabRemovesTheMailedParcelAndAnUnknownCodeIsUnregistered()
     {
         Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True");
         Open();
@@ -255,6 +255,10 @@ public class PostHandlingTests : IDisposable
         Assert.Equal("maija.virta@posti.local", (string)claimed.Element("Mailed").Element("EmailAddress"));
         Assert.Equal("Liisa", (string)claimed.Element("Pickup").Element("Name"));
         Assert.Empty(XElement.Load("unclaimed.xml").Elements());
+
+        new DataParser().ParseClaimed(new[] { "1512261030", "X8", "Ville" });
+        Assert.Equal("Ville", (string)Delivery(Path.Combine("logs", Today + "claimed.xml"), "X8").Element("Pickup").Element("Name"));
+        Assert.Contains("Kirjataan rekisteröimätön paketti X8", File.ReadAllText("eventlog.log"));
     }
 
     [Fact]
