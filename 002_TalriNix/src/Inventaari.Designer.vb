@@ -118,7 +118,7 @@ Partial Public Class Inventaari
         '
         Me.Label19.Location = New System.Drawing.Point(8, 208)
         Me.Label19.Size = New System.Drawing.Size(120, 20)
-        Me.Label19.Visible = False
+        Me.Label19.Visible = True
         '
         'Button2
         '

@@ -114,6 +114,7 @@ Public Class InventaariTests
     <Fact>
     Public Sub RowLabelShowsOneLessThanTheLinesOfTheList()
         Open()
+        Assert.True(Form.Label19.Visible)
         Assert.Equal("Rivit: 0 kpl", Form.Label19.Text)
         File.WriteAllLines(Folder & "lista.csv", {"otsikko", "a", "b"})
         Raise(Form.Label19, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
