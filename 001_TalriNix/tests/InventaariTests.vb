@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports TestHelpers
 Imports Xunit

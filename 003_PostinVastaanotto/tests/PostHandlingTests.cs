@@ -1,5 +1,4 @@
 using System;
-using System.Data;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
@@ -84,6 +83,13 @@ public class PostHandlingTests : IDisposable
     {
         DataGridView grid = Get<DataGridView>("FirstReceiverGrid");
         grid.CurrentCell = grid.Rows[row].Cells[0];
+    }
+
+    void MailTheChosenParcelToMaija()
+    {
+        Search("Maija", "Virta");
+        Pick(0);
+        Click("FirstSendMail");
     }
 
     static XElement Delivery(string file, string code)
@@ -242,9 +248,7 @@ public class PostHandlingTests : IDisposable
     {
         Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True");
         Open();
-        Search("Maija", "Virta");
-        Pick(0);
-        Click("FirstSendMail");
+        MailTheChosenParcelToMaija();
         Get<TabControl>("Interface").SelectedIndex = 1;
         Type("SecondName", "Liisa");
         answers.Answer = DialogResult.Yes;
@@ -307,9 +311,7 @@ public class PostHandlingTests : IDisposable
         MethodInfo tick = typeof(PostHandling).GetMethod("WarningTimer_Tick", BindingFlags.NonPublic | BindingFlags.Instance);
         tick.Invoke(form, new object[] { null, EventArgs.Empty });
         Assert.Empty(answers.Texts);
-        Search("Maija", "Virta");
-        Pick(0);
-        Click("FirstSendMail");
+        MailTheChosenParcelToMaija();
         Settings.Default.Warningdate = Today;
         tick.Invoke(form, new object[] { null, EventArgs.Empty });
         Assert.Empty(answers.Texts);
@@ -335,9 +337,7 @@ public class PostHandlingTests : IDisposable
     {
         Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True", "1512260500;A2;Posti;Verkkokauppa;Talous;Matti Virtanen;Pekka;False");
         Open();
-        Search("Maija", "Virta");
-        Pick(0);
-        Click("FirstSendMail");
+        MailTheChosenParcelToMaija();
         new DataParser().CreateUnclaimedCSV();
         Assert.Equal(new[] { "Pakettikoodi;Saaja;Sähköpostin saaja", "A1;Virta Maija;Virta Maija", "A2;Matti Virtanen;" },
             File.ReadAllLines("unclaimed.csv"));
