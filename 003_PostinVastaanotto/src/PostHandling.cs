@@ -632,7 +632,9 @@ namespace PostinVastaanotto
         void UpdateUnClaimed()
         {
             // Clear empties the rows but keeps the columns, so GetMailedArray must match the order
-            // code, name, email, phone.
+            // code, name, email, phone. The grid is unbound while the table is rebuilt, and bound
+            // again below, so that it lists the new rows.
+            SecondNotClaimedDataView.DataSource = null;
             EmailedTable.Clear();
             foreach (PostalDelivery delivery in parser.ReturnUnclaimed(false))
             {

@@ -79,9 +79,9 @@ public class PostHandlingTests : IDisposable
         Click("FirstSearchButton");
     }
 
-    void Pick(int row)
+    void Pick(int row, string name = "FirstReceiverGrid")
     {
-        DataGridView grid = Get<DataGridView>("FirstReceiverGrid");
+        DataGridView grid = Get<DataGridView>(name);
         grid.CurrentCell = grid.Rows[row].Cells[0];
     }
 
@@ -194,6 +194,9 @@ public class PostHandlingTests : IDisposable
         Pick(Array.IndexOf(Rows("FirstReceiverGrid"), "Virta Maija|IT|maija.virta@posti.local|0407654321"));
         Click("FirstSendMail");
         Assert.Equal(new[] { "A2 Matti Virtanen" }, Codes());
+        Get<TabControl>("Interface").SelectedIndex = 1;
+        Assert.Equal(new[] { "A1|Virta Maija|maija.virta@posti.local|0407654321" }, Rows("SecondNotClaimedDataView"));
+        Get<TabControl>("Interface").SelectedIndex = 0;
         Pick(Array.IndexOf(Rows("FirstReceiverGrid"), "Virtanen Matti|Talous|matti.virtanen@posti.local|0401234567"));
         Click("FirstSendMail");
         Assert.Empty(Codes());
@@ -246,19 +249,21 @@ public class PostHandlingTests : IDisposable
     [Fact]
     public void ClaimingOnTheUnclaimedTabRemovesTheMailedParcelAndAnUnknownCodeIsUnregistered()
     {
-        Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True");
+        Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True", "1512260500;A2;Posti;Verkkokauppa;Talous;Matti Virtanen;Pekka;False");
         Open();
+        MailTheChosenParcelToMaija();
         MailTheChosenParcelToMaija();
         Get<TabControl>("Interface").SelectedIndex = 1;
         Type("SecondName", "Liisa");
         answers.Answer = DialogResult.Yes;
+        Pick(1, "SecondNotClaimedDataView");
         Click("SecondPickedUp");
 
-        Assert.Empty(Rows("SecondNotClaimedDataView"));
-        XElement claimed = Delivery(Path.Combine("logs", Today + "claimed.xml"), "A1");
+        Assert.Equal(new[] { "A1|Virta Maija|maija.virta@posti.local|0407654321" }, Rows("SecondNotClaimedDataView"));
+        XElement claimed = Delivery(Path.Combine("logs", Today + "claimed.xml"), "A2");
         Assert.Equal("maija.virta@posti.local", (string)claimed.Element("Mailed").Element("EmailAddress"));
         Assert.Equal("Liisa", (string)claimed.Element("Pickup").Element("Name"));
-        Assert.Empty(XElement.Load("unclaimed.xml").Elements());
+        Assert.Equal(new[] { "A1" }, XElement.Load("unclaimed.xml").Elements("Delivery").Select(d => (string)d.Attribute("PackageCode")));
 
         new DataParser().ParseClaimed(new[] { "1512261030", "X8", "Ville" });
         Assert.Equal("Ville", (string)Delivery(Path.Combine("logs", Today + "claimed.xml"), "X8").Element("Pickup").Element("Name"));
