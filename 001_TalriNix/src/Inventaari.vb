@@ -94,8 +94,8 @@ Partial Public Class Inventaari
         Dim w As StreamWriter = New StreamWriter(fs)
 
         Dim rivi As String
-        ' hh is the 12-hour clock with no AM/PM marker, so 14:05 and 02:05 both end in 0205.
-        rivi = Format(Now, "ddMMyyhhmm")
+        ' HH is the 24-hour clock, so 14:05 ends in 1405 and 02:05 in 0205.
+        rivi = Format(Now, "ddMMyyHHmm")
 
         rivi = rivi + ";"
 

@@ -35,6 +35,7 @@ Public Class InventaariTests
 
     <Fact>
     Public Sub SavingAppendsOneClaimLinePerPickupAndKeepsTheSignature()
+        Clock.SetHour(13)
         Open()
         Form.TextBox1.Text = "JJFI001"
         Form.TextBox3.Text = "Virtanen"
@@ -48,7 +49,7 @@ Public Class InventaariTests
         Assert.Equal(2, lines.Length)
         Assert.Matches("^\d{10};JJFI001;Virtanen;$", lines(0))
         Assert.Matches("^\d{10};JJFI002;Virtanen;$", lines(1))
-        Assert.StartsWith(Now.ToString("ddMMyy"), lines(0))
+        Assert.StartsWith(Now.ToString("ddMMyyHH"), lines(0))
         Assert.Equal({"Kuittaus tallennettu.", "Kuittaus tallennettu."}, Answers.Texts)
     End Sub
 
@@ -83,6 +84,7 @@ Public Class InventaariTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Clock.Reset()
         Answers.Dispose()
         Form.Dispose()
         File.Delete(Claims)

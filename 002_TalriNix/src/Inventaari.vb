@@ -98,11 +98,12 @@ Partial Public Class Inventaari
 
         tiedostopath = "\My Documents\received.csv"
 
-        Dim fs As New System.IO.FileStream(tiedostopath, IO.FileMode.Append, IO.FileAccess.Write)
+        ' Using closes received.csv also when a pick-list write below throws.
+        Using fs As New System.IO.FileStream(tiedostopath, IO.FileMode.Append, IO.FileAccess.Write)
         Dim re As String
 
         Dim sw As New System.IO.StreamWriter(fs)
-        re = Format(Now, "ddMMyyhhmm")
+        re = Format(Now, "ddMMyyHHmm")
 
         Dim rivit As String
 
@@ -154,6 +155,7 @@ Partial Public Class Inventaari
         sw.WriteLine(rivit)
 
         sw.Close()
+        End Using
 
         haerivit()
         ' Only the typed pick fields are cleared here. TextBox3 and kylma keep their values,
@@ -205,7 +207,7 @@ Partial Public Class Inventaari
         End If
     End Sub
 
-    Private Sub TextBox1_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox1_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
         If Not e.KeyCode = 13 Then Exit Sub
         If TextBox1.TextLength > 0 Then
             TextBox1.Text = Replace(TextBox1.Text.Trim, ";", " ")
@@ -316,10 +318,10 @@ Partial Public Class Inventaari
 
         objReader.Close()
 
-        ' IndexOf is a substring test over the whole file, not a line match. A value contained
-        ' in an existing longer entry is not appended, and an empty value (IndexOf returns 0)
-        ' is never appended.
-        If sLine.IndexOf(sisalto) = -1 Then
+        ' The value is matched against whole lines, so a value contained in an existing longer
+        ' entry is still appended. An empty value matches the empty text after a final line
+        ' break, so it adds no entry.
+        If Array.IndexOf(Split(sLine.Replace(vbCr, ""), vbLf), sisalto) = -1 Then
 
             Dim fs As New System.IO.FileStream(tiedosto, IO.FileMode.Append, IO.FileAccess.Write)
             Dim sw As New System.IO.StreamWriter(fs)
@@ -435,14 +437,14 @@ Partial Public Class Inventaari
 
             Try
 
-                ' If the first Delete throws, claim.csv is not deleted and no confirmation is
-                ' shown, because the Catch is empty.
+                ' If the first Delete throws, claim.csv is not deleted and the error is shown
+                ' instead of the confirmation.
                 tied.Delete()
                 halm.Delete()
                 MessageBox.Show("Rivit tyhjennetty.", "Vastaanotto", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
 
             Catch ex As Exception
-
+                MessageBox.Show("Rivien tyhjennys epäonnistui: " & ex.Message, "Vastaanotto", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             End Try
 
         Else

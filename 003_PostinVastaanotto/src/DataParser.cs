@@ -43,7 +43,9 @@ namespace PostinVastaanotto
                 ParseClaimedCodes();
                 return;
             }
-            StreamReader streamReader = new StreamReader(strPostDataFile, Encoding.Default);
+            // The using block closes claim.csv also when a line or a load throws.
+            using (StreamReader streamReader = new StreamReader(strPostDataFile, Encoding.Default))
+            {
             XmlDocument xmlDocTakenList = new XmlDocument(); //XML-paketti, jossa noudetut paketit
             // There is one claimed log per day, named with six digits of day, month and year
             // followed by "claimed.xml". A run on another day starts a new file and does not add
@@ -89,9 +91,9 @@ namespace PostinVastaanotto
                 if (deliveriesDoc.DocumentElement == null)
                 {
                     DataParser.WriteLog("Löydetty paketti " + packetCode + ", hakemattomien pakettien listaa ei löytynyt.");
-                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyhhmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(linecontents, xmlDocTakenList));
-                    if (!xmlDocTakenList.DocumentElement.InnerText.Contains(deliveryNode.ToString()))
+                    if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + packetCode + "\"]") == null)
                     {
                         DataParser.WriteLog("Lisätään noodi noudettujen pakettien tiedostoon.");
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
@@ -106,9 +108,9 @@ namespace PostinVastaanotto
                 {
                     DataParser.WriteLog("Löydetty paketti " + packetCode + ", hakemattomien listasta ei löytynyt paketin kooodia.");
                     //Ei löydetty pakettia jota nouto.csv:ssä oli listattu --> luodaan omalla tiedolla uusi paketti
-                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyhhmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(linecontents, xmlDocTakenList));
-                    if (!xmlDocTakenList.DocumentElement.InnerText.Contains(deliveryNode.ToString()))
+                    if (xmlDocTakenList.SelectSingleNode(findPath) == null)
                     {
                         DataParser.WriteLog("Lisätään noodi noudettujen pakettien tiedostoon.");
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
@@ -149,12 +151,14 @@ namespace PostinVastaanotto
             streamReader.Close();
             File.Delete(strPostDataFile);
             DataParser.WriteLog("Tallennetaan poistot tiedostoon: " + deliveriesPath);
-            // unclaimed.xml is written even when it did not exist before. In that case the
-            // document has no root element.
-            deliveriesDoc.Save(deliveriesPath);
+            // unclaimed.xml is written back only when it was loaded; a document without a root
+            // element cannot be saved.
+            if (deliveriesDoc.DocumentElement != null)
+                deliveriesDoc.Save(deliveriesPath);
             // This final pass removes any delivery whose code is in claimedcodes.txt, including
             // codes added in this run.
             ParseClaimedCodes();
+            }
     }
         /// <summary>
         /// Exports the claimed log for the day of startstring as CSV with the columns code,
@@ -292,12 +296,12 @@ namespace PostinVastaanotto
             if (xmlDocDeliveryList.DocumentElement == null)
             {
                 DataParser.WriteLog("Kirjataan paketti " + linecontents + " noudetuksi, saapuneiden pakettien listaa ei löytynyt.");
-                XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyhhmm"), linecontents, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), linecontents, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                 deliveryNode.AppendChild(GeneratePickup(columns, xmlDocTakenList));
                 DataParser.WriteLog("Noodin lisäys kantaan");
-                // With no unclaimed list there is no duplicate check here. Repeating the same
-                // manual claim adds another node.
-                xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
+                // A code already in today's log is not added again.
+                if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + linecontents + "\"]") == null)
+                    xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
                 AddClaimedCode(linecontents);
                 boolDeletion = false;
             }
@@ -310,10 +314,10 @@ namespace PostinVastaanotto
                 if (packetNode == null)
                 {
                     DataParser.WriteLog("Kirjataan rekisteröimätön paketti " + linecontents + " tyhjällä noodilla");
-                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyhhmm"), linecontents, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), linecontents, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(columns, xmlDocTakenList));
 
-                    if (!xmlDocTakenList.DocumentElement.InnerText.Contains(deliveryNode.ToString()))
+                    if (xmlDocTakenList.SelectSingleNode(findPath) == null)
                     {
                         DataParser.WriteLog("Noodin lisäys kantaan");
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
@@ -346,7 +350,8 @@ namespace PostinVastaanotto
             DataParser.WriteLog("Tallennetaan haetut tiedostoon: " + LocalDirectory);
             xmlDocTakenList.Save(LocalDirectory);
             DataParser.WriteLog("Tallennetaan haettujen poisto tiedostoon: " + deliveriesPath);
-            xmlDocDeliveryList.Save(deliveriesPath);
+            if (xmlDocDeliveryList.DocumentElement != null)
+                xmlDocDeliveryList.Save(deliveriesPath);
         }
         /// <summary>
         /// Builds a Pickup element with PickupDate from column 0 and Name from column 2. Column 1,
@@ -447,7 +452,9 @@ namespace PostinVastaanotto
             {
                 xmlDocument.AppendChild(xmlDocument.CreateElement("Root"));
             }
-            StreamReader streamReader = new StreamReader(strPostDataFile, Encoding.Default);
+            // The using block closes received.csv also when a line throws.
+            using (StreamReader streamReader = new StreamReader(strPostDataFile, Encoding.Default))
+            {
                 XmlDocument deliveriesDoc = new XmlDocument();
             string deliveriesPath = Directory.GetCurrentDirectory();
             string packetcodePath = deliveriesPath + @"\packetcodes.txt";
@@ -487,13 +494,13 @@ namespace PostinVastaanotto
                 {
                     DataParser.WriteLog("Lisätään paketti saapuneiden listaan");
                     deliveriesDoc.DocumentElement.AppendChild(dropoffNode);
-                    // The code is appended to packetcodes.txt right away. Because processedpackets
-                    // is not refreshed, a code repeated within the same CSV is added twice in this
-                    // run.
+                    // The code is appended to packetcodes.txt right away, and processedpackets is
+                    // read again, so a code repeated within the same CSV is added only once.
                     using (StreamWriter sw = new StreamWriter(packetcodePath, true))
                     {
                         sw.WriteLine("#" + linecontents[1] + "#");
                     }
+                    processedpackets = File.ReadAllLines(packetcodePath, Encoding.Default);
                 }
                 
 
@@ -504,6 +511,7 @@ namespace PostinVastaanotto
             deliveriesDoc.Save(deliveriesPath);
             streamReader.Close();
             File.Delete(strPostDataFile);
+            }
         }
         /// <summary>
         /// Removes from unclaimed.xml every delivery whose code appears as "#code#" in
@@ -533,7 +541,9 @@ namespace PostinVastaanotto
             {
                 processedPackets = new string[1];
             }
-            foreach (XmlAttribute attribute in packetlist)
+            // The matches are copied first: removing a delivery while SelectNodes' list is read
+            // would stop the list early and skip later matches.
+            foreach (XmlAttribute attribute in packetlist.Cast<XmlAttribute>().ToList())
             {
                 if (processedPackets.Contains("#" + attribute.Value + "#"))
                 {

@@ -785,9 +785,8 @@ namespace PostinVastaanotto
             if (MessageBox.Show("Haluatko varmasti kuitata paketin haetuksi?", "Paketin kuittaus!", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) == DialogResult.Yes)
             {
                 string[] args = new string[3];
-                // The claim timestamp uses "hh", the 12-hour clock, so 14:05 and 02:05 give the
-                // same time digits.
-                args[0] = DateTime.Now.ToString("ddMMyyhhmm");
+                // The claim timestamp uses the 24-hour clock.
+                args[0] = DateTime.Now.ToString("ddMMyyHHmm");
                 args[1] = (this.SecondNotClaimedDataView.SelectedRows[0].Cells[0].Value.ToString());
                 args[2] = this.SecondName.Text;
                 // The three-element array is ordered timestamp, package code, claimer name. Both
@@ -814,6 +813,11 @@ namespace PostinVastaanotto
         /// </summary>
         private void FirstCodeCombo_SelectedIndexChanged(object sender, EventArgs e)
         {
+            // An emptied list leaves no item selected, and the search fields are left as they are.
+            if (FirstCodeCombo.SelectedItem == null)
+            {
+                return;
+            }
             string bufferdata = FirstCodeCombo.SelectedItem.ToString();
             int plc = bufferdata.IndexOf(' ');
             // A combo item must contain a space, and the package code is the text before the first
@@ -851,9 +855,10 @@ namespace PostinVastaanotto
                 }
                 else // Pelkästään yksi nimi.
                 {
-                    // A name with no space fills only the first-name field and leaves the
-                    // last-name field as it was.
+                    // A name with no space fills the first-name field and empties the last-name
+                    // field.
                     FirstRecipientNameSearch.Text = delivery.receiver;
+                    FirstRecipientLastNameSearch.Text = string.Empty;
                 }
             }
 
@@ -865,12 +870,17 @@ namespace PostinVastaanotto
         /// </summary>
         private void FirstConfirmClaimed_Click(object sender, EventArgs e)
         {
+            // With no parcel listed there is nothing to claim.
+            if (FirstCodeCombo.SelectedItem == null)
+            {
+                return;
+            }
             if (MessageBox.Show("Haluatko varmasti kuitata paketin haetuksi?", "Paketin kuittaus!", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) == DialogResult.Yes)
             {
                 string bufferdata = FirstCodeCombo.SelectedItem.ToString();
                 int plc = bufferdata.IndexOf(' ');
                 string[] args = new string[3];
-                args[0] = DateTime.Now.ToString("ddMMyyhhmm");
+                args[0] = DateTime.Now.ToString("ddMMyyHHmm");
                 // This uses the same code extraction as the combo handler, so an item without a
                 // space throws here too.
                 args[1] = bufferdata.Remove(plc);

@@ -55,8 +55,8 @@ namespace PostinVastaanotto {
             System.Xml.XmlNode mailed = doc.CreateNode(System.Xml.XmlNodeType.Element, "Mailed", null);
 
             System.Xml.XmlAttribute attr = doc.CreateAttribute("SendTime");
-            // Twelve-hour hh with no AM/PM, so 14:05 and 02:05 on one day log the same value.
-            attr.Value = DateTime.Now.ToString("ddMMyyhhmm");
+            // The send time uses the 24-hour clock.
+            attr.Value = DateTime.Now.ToString("ddMMyyHHmm");
             mailed.Attributes.Append(attr);
 
             string[] mail_array = receiver.GetArray();

@@ -144,7 +144,7 @@ public class PostHandlingTests : IDisposable
         Assert.Equal("Maija", Get<TextBox>("FirstRecipientLastNameSearch").Text);
         codes.SelectedIndex = 2;
         Assert.Equal("Kalle", Get<TextBox>("FirstRecipientNameSearch").Text);
-        Assert.Equal("Maija", Get<TextBox>("FirstRecipientLastNameSearch").Text);
+        Assert.Equal("", Get<TextBox>("FirstRecipientLastNameSearch").Text);
     }
 
     [Fact]
@@ -185,6 +185,7 @@ public class PostHandlingTests : IDisposable
     [Fact]
     public void SendingMailsTheChosenPersonAndMarksTheParcelMailed()
     {
+        Clock.SetHour(13);
         Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True", "1512260500;A2;Posti;Verkkokauppa;Talous;Matti Virtanen;Pekka;False");
         Open();
         Type("ThirdEmailColdTopic", "Kylmä #CODE#");
@@ -207,7 +208,7 @@ public class PostHandlingTests : IDisposable
         Assert.Equal("To: maija.virta@posti.local" + nl + "Subject: Kylmä A1" + nl + nl + "Hei Virta Maija, A1 lähettäjältä Amazon", mails[0]);
         Assert.Equal("To: matti.virtanen@posti.local" + nl + "Subject: Paketti A2" + nl + nl + "Hei Matti Virtanen, A2 lähettäjältä Verkkokauppa", mails[1]);
         XElement mailed = Delivery("unclaimed.xml", "A1").Element("Mailed");
-        Assert.Matches(@"^\d{10}$", (string)mailed.Attribute("SendTime"));
+        Assert.Matches("^" + DateTime.Now.ToString("ddMMyyHH") + @"\d\d$", (string)mailed.Attribute("SendTime"));
         Assert.Equal(new[] { "Virta Maija", "IT", "maija.virta@posti.local", "0407654321" }, mailed.Elements().Select(e => e.Value));
         Assert.Equal("Kylmä #CODE#", Settings.Default.EmailCold);
 
@@ -348,8 +349,36 @@ public class PostHandlingTests : IDisposable
             File.ReadAllLines("unclaimed.csv"));
     }
 
+    [Fact]
+    public void ClaimsWithoutAnUnclaimedListAreLoggedAsUnregistered()
+    {
+        File.WriteAllLines(Path.Combine(inbox, "claim.csv"), new[] { "1512261031;X9;Ville;" });
+        Open();
+        new DataParser().ParseClaimed(new[] { "1512261030", "X8", "Kalle" });
+
+        string log = Path.Combine("logs", Today + "claimed.xml");
+        Assert.Equal("Ville", (string)Delivery(log, "X9").Element("Pickup").Element("Name"));
+        Assert.Equal("Kalle", (string)Delivery(log, "X8").Element("Pickup").Element("Name"));
+        Assert.Equal(new[] { "#X9#", "#X8#" }, File.ReadAllLines("claimedcodes.txt"));
+        Assert.Empty(Directory.GetFiles(inbox));
+    }
+
+    [Fact]
+    public void ClaimingTheLastParcelOnTheFirstTabEmptiesTheListAndAnotherClaimDoesNothing()
+    {
+        Arrive("1512260459;A1;DHL;Amazon;IT;Virta Maija;Pekka;True");
+        Open();
+        answers.Answer = DialogResult.Yes;
+        Click("FirstConfirmClaimed");
+        Assert.Empty(Codes());
+        Click("FirstConfirmClaimed");
+        Assert.Single(answers.Texts);
+        Assert.Equal(new[] { "#A1#" }, File.ReadAllLines("claimedcodes.txt"));
+    }
+
     public void Dispose()
     {
+        Clock.Reset();
         answers.Dispose();
         if (form != null) form.Dispose();
         Directory.SetCurrentDirectory(start);
