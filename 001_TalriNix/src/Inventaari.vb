@@ -84,7 +84,6 @@ Partial Public Class Inventaari
     Private Sub TallennaKaikki()
 
         Dim tiedostonimi As String
-        Dim Paivamaara As String = Format(Now, "ddMMyy")
 
         tiedostonimi = "\My Documents\claim.csv"
 

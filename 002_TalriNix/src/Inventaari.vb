@@ -53,7 +53,7 @@ Partial Public Class Inventaari
     Private Sub haerivit()
 
         Dim rivit As Integer
-        Dim status As StreamReader
+        Dim sReader As StreamReader
 
         ' A missing or unreadable lista.csv lands in the empty Catch, so the count stays 0 and
         ' the label shows 0.
@@ -61,16 +61,16 @@ Partial Public Class Inventaari
         Try
             'basic error handling 
 
-            status = New StreamReader("\My Documents\lista.csv")
-            Dim vname As String
+            sReader = New StreamReader("\My Documents\lista.csv")
+            Dim sNextLine As String
             Do
 
-                vname = status.ReadLine
-                If vname Is Nothing = False Then
+                sNextLine = sReader.ReadLine
+                If sNextLine Is Nothing = False Then
                     rivit = rivit + 1
                 End If
-            Loop Until vname Is Nothing
-            status.Close()
+            Loop Until sNextLine Is Nothing
+            sReader.Close()
         Catch ex As Exception
         End Try
 
@@ -92,9 +92,7 @@ Partial Public Class Inventaari
 
     Private Sub TallennaKaikki()
 
-        Dim paivays As String
         Dim tiedostopath As String
-        paivays = Format(Now, "ddMMyy")
 
         tiedostopath = "\My Documents\received.csv"
 
@@ -109,7 +107,7 @@ Partial Public Class Inventaari
 
         ' The row is time;code;carrier;sender;department;recipient;attendant;True/False. A
         ' reader of received.csv depends on this field order.
-        rivit = rivit + re & ";"
+        rivit = re & ";"
         rivit = rivit & TextBox1.Text & ";"
         ' For each pick field, whichever of the text box and the combo is visible supplies the
         ' value. Only a typed value is added to that pick-list file.
@@ -169,8 +167,8 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox2_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox2.KeyUp
-        ' Key code 13 is Enter. Other keys leave the text untouched.
-        If Not e.KeyCode = 13 Then Exit Sub
+        ' Keys other than Enter leave the text untouched.
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         ' A semicolon would split the CSV field, so it is replaced by a space. The same rule
         ' applies in each KeyUp handler.
         If TextBox2.TextLength > 0 Then TextBox2.Text = Replace(TextBox2.Text.Trim, ";", " ")
@@ -178,7 +176,7 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox3_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox3.TextLength > 0 Then
             TextBox3.Text = Replace(TextBox3.Text.Trim, ";", " ")
             TextBox4.Focus()
@@ -186,14 +184,14 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox4_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox4.TextLength > 0 Then
             TextBox4.Text = Replace(TextBox4.Text.Trim, ";", " ")
         End If
     End Sub
 
     Private Sub TextBox6_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox6.TextLength > 0 Then
             TextBox6.Text = Replace(TextBox6.Text.Trim, ";", " ")
             TextBox7.Focus()
@@ -201,14 +199,14 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox7_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox7.TextLength > 0 Then
             TextBox7.Text = Replace(TextBox7.Text.Trim, ";", " ")
         End If
     End Sub
 
     Private Sub TextBox1_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox1.TextLength > 0 Then
             TextBox1.Text = Replace(TextBox1.Text.Trim, ";", " ")
             TextBox4.Focus()
@@ -406,10 +404,10 @@ Partial Public Class Inventaari
 
             Next tulos
 
-        Catch ofd As Exception
+        Catch ex As Exception
             ' A missing file shows this message and leaves that combo empty. The other combos
             ' still load, because each has its own call.
-            MessageBox.Show("Valikon oletusarvot puuttuvat: " & "\My Documents\" & TiedostoNimi & ".txt " & ofd.Message)
+            MessageBox.Show("Valikon oletusarvot puuttuvat: " & "\My Documents\" & TiedostoNimi & ".txt " & ex.Message)
         End Try
 
     End Sub
@@ -427,12 +425,12 @@ Partial Public Class Inventaari
         Dim tiedosto As String
         Dim tiedosto2 As String
         Dim tied As FileInfo
-        Dim halm As FileInfo
+        Dim kuittaukset As FileInfo
 
         tiedosto = "\My Documents\received.csv"
         tied = New FileInfo(tiedosto)
         tiedosto2 = "\My Documents\claim.csv"
-        halm = New FileInfo(tiedosto2)
+        kuittaukset = New FileInfo(tiedosto2)
         If MessageBox.Show("Kaikki tallennetut rivit poistetaan.", "Vastaanotto", MessageBoxButtons.OKCancel, MessageBoxIcon.None, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.OK Then
 
             Try
@@ -440,7 +438,7 @@ Partial Public Class Inventaari
                 ' If the first Delete throws, claim.csv is not deleted and the error is shown
                 ' instead of the confirmation.
                 tied.Delete()
-                halm.Delete()
+                kuittaukset.Delete()
                 MessageBox.Show("Rivit tyhjennetty.", "Vastaanotto", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
 
             Catch ex As Exception
@@ -476,7 +474,7 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox4_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox4.KeyUp
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox4.TextLength > 0 Then
             TextBox4.Text = Replace(TextBox4.Text.Trim, ";", " ")
         End If
@@ -484,7 +482,7 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox6_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox6.KeyUp
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox6.TextLength > 0 Then
             TextBox6.Text = Replace(TextBox6.Text.Trim, ";", " ")
         End If
@@ -492,7 +490,7 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox7_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox7.KeyUp
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox7.TextLength > 0 Then
             TextBox7.Text = Replace(TextBox7.Text.Trim, ";", " ")
 
@@ -504,7 +502,7 @@ Partial Public Class Inventaari
     End Sub
 
     Private Sub TextBox3_KeyUp1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox3.KeyUp
-        If Not e.KeyCode = 13 Then Exit Sub
+        If Not e.KeyCode = Keys.Enter Then Exit Sub
         If TextBox3.TextLength > 0 Then
             TextBox3.Text = Replace(TextBox3.Text.Trim, ";", " ")
         End If
