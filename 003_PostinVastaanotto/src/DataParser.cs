@@ -23,7 +23,6 @@ namespace PostinVastaanotto
             DataParser.WriteLog("Parsitaan haetut paketit tiedostosta.");
 
             string strPostDataFile = "";
-            bool boolDeletion = false;
             // The folder setting may or may not end in a backslash, so the separator is added only
             // when it is missing. This keeps the path from ending up with a doubled or missing
             // separator.
@@ -91,14 +90,13 @@ namespace PostinVastaanotto
                 if (deliveriesDoc.DocumentElement == null)
                 {
                     DataParser.WriteLog("Löydetty paketti " + packetCode + ", hakemattomien pakettien listaa ei löytynyt.");
-                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                    XmlNode deliveryNode = GenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(linecontents, xmlDocTakenList));
                     if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + packetCode + "\"]") == null)
                     {
                         DataParser.WriteLog("Lisätään noodi noudettujen pakettien tiedostoon.");
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
                     }
-                    boolDeletion = false;
                     AddClaimedCode(packetCode);
                         continue;
                 }
@@ -108,7 +106,7 @@ namespace PostinVastaanotto
                 {
                     DataParser.WriteLog("Löydetty paketti " + packetCode + ", hakemattomien listasta ei löytynyt paketin kooodia.");
                     //Ei löydetty pakettia jota nouto.csv:ssä oli listattu --> luodaan omalla tiedolla uusi paketti
-                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                    XmlNode deliveryNode = GenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(linecontents, xmlDocTakenList));
                     if (xmlDocTakenList.SelectSingleNode(findPath) == null)
                     {
@@ -116,7 +114,6 @@ namespace PostinVastaanotto
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
                     }
                     AddClaimedCode(packetCode);
-                    boolDeletion = false;
 
                 }
                 else //Paketti löytyi.
@@ -135,7 +132,6 @@ namespace PostinVastaanotto
                         AddClaimedCode(packetCode);
 
                     }
-                    boolDeletion = true; 
                     // The parcel is removed from the in-memory unclaimed list. This only reaches
                     // disk when deliveriesDoc is saved after the loop.
                     deliveriesDoc.DocumentElement.RemoveChild(packetNode);
@@ -190,12 +186,11 @@ namespace PostinVastaanotto
                 XmlNodeList nodelist = root.ChildNodes;
                 foreach (XmlNode node in nodelist)
                 {
-                    string path = ".";
                     XmlAttribute packageattribute = node.Attributes["PackageCode"];
                     string packetcode = packageattribute.InnerText;
-                    string receiver = node.SelectSingleNode(path + @"/Department/Receiver").InnerText;
-                    string claimant = node.SelectSingleNode(path + @"/Pickup/Name").InnerText;
-                    string pickuptime = node.SelectSingleNode(path + @"/Pickup/PickupDate").InnerText;
+                    string receiver = node.SelectSingleNode(@"./Department/Receiver").InnerText;
+                    string claimant = node.SelectSingleNode(@"./Pickup/Name").InnerText;
+                    string pickuptime = node.SelectSingleNode(@"./Pickup/PickupDate").InnerText;
                     csvContent = csvContent + packetcode + ";" + receiver + ";" + claimant + ";" + pickuptime + Environment.NewLine;
 
                 }
@@ -261,7 +256,6 @@ namespace PostinVastaanotto
         {
             DataParser.WriteLog("Kirjataan käsin paketti noudetuksi");
             //Tämä funktio lisää manuaaleja pakettien noudetuksi merkkejä tai luo noutotiedoston manuaalisesti annetuista parametreista
-            bool boolDeletion = false;
             XmlDocument xmlDocTakenList = new XmlDocument(); //XML-paketti, jossa noudetut paketit
             string LogFile = DateTime.Today.ToString("ddMMyy") + "claimed.xml";
             string LocalDirectory = Directory.GetCurrentDirectory();
@@ -281,7 +275,7 @@ namespace PostinVastaanotto
             {
                 node = xmlDocTakenList.AppendChild(xmlDocTakenList.CreateElement("Root"));
             }
-            string linecontents;
+            string packetCode;
             XmlDocument xmlDocDeliveryList = new XmlDocument();
             string deliveriesPath = Directory.GetCurrentDirectory();
             deliveriesPath += @"\unclaimed.xml";
@@ -291,54 +285,51 @@ namespace PostinVastaanotto
             }
             //Luetaan rivi ja sen jälkeen luodaan nouto-XML-elementti.
             
-            linecontents = columns[1];
+            packetCode = columns[1];
             XmlNode pickupNode = GeneratePickup(columns, xmlDocTakenList);
             if (xmlDocDeliveryList.DocumentElement == null)
             {
-                DataParser.WriteLog("Kirjataan paketti " + linecontents + " noudetuksi, saapuneiden pakettien listaa ei löytynyt.");
-                XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), linecontents, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                DataParser.WriteLog("Kirjataan paketti " + packetCode + " noudetuksi, saapuneiden pakettien listaa ei löytynyt.");
+                XmlNode deliveryNode = GenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                 deliveryNode.AppendChild(GeneratePickup(columns, xmlDocTakenList));
                 DataParser.WriteLog("Noodin lisäys kantaan");
                 // A code already in today's log is not added again.
-                if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + linecontents + "\"]") == null)
+                if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + packetCode + "\"]") == null)
                     xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
-                AddClaimedCode(linecontents);
-                boolDeletion = false;
+                AddClaimedCode(packetCode);
             }
 
             else
             {
 
-                string findPath = "/Root/Delivery[@PackageCode=\"" + linecontents + "\"]";
+                string findPath = "/Root/Delivery[@PackageCode=\"" + packetCode + "\"]";
                 XmlNode packetNode = xmlDocDeliveryList.SelectSingleNode(findPath);
                 if (packetNode == null)
                 {
-                    DataParser.WriteLog("Kirjataan rekisteröimätön paketti " + linecontents + " tyhjällä noodilla");
-                    XmlNode deliveryNode = GenenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), linecontents, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
+                    DataParser.WriteLog("Kirjataan rekisteröimätön paketti " + packetCode + " tyhjällä noodilla");
+                    XmlNode deliveryNode = GenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(columns, xmlDocTakenList));
 
                     if (xmlDocTakenList.SelectSingleNode(findPath) == null)
                     {
                         DataParser.WriteLog("Noodin lisäys kantaan");
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
-                        AddClaimedCode(linecontents);
+                        AddClaimedCode(packetCode);
                     }
-                    boolDeletion = false;
                 }
                 else //Paketti löytyi.
                 {
                     
-                    DataParser.WriteLog("Paketti " + linecontents + " lisätään noudetuksi.");
+                    DataParser.WriteLog("Paketti " + packetCode + " lisätään noudetuksi.");
                     XmlNode node2 = xmlDocTakenList.ImportNode(packetNode, true);
                     node2.AppendChild(GeneratePickup(columns, xmlDocTakenList));
                     if (!xmlDocTakenList.DocumentElement.InnerXml.Contains(node2.OuterXml))
                     {
                         DataParser.WriteLog("Noodin lisäys kantaan");
                         xmlDocTakenList.DocumentElement.AppendChild(node2);
-                        AddClaimedCode(linecontents);
+                        AddClaimedCode(packetCode);
                     }
-                    boolDeletion = true;
-                    DataParser.WriteLog("Paketti " + linecontents + " poistetaan saapuneista.");
+                    DataParser.WriteLog("Paketti " + packetCode + " poistetaan saapuneista.");
                     // Removal from unclaimed.xml becomes permanent with the save below. After
                     // that, the delivery's details exist only in the day's claimed log.
                     xmlDocDeliveryList.DocumentElement.RemoveChild(packetNode);
@@ -411,7 +402,7 @@ namespace PostinVastaanotto
 
         /// <summary>
         /// Reads received.csv and adds each new parcel to unclaimed.xml. Each line is split on ';'
-        /// into at least eight columns in the layout GenenerateDropoffNode expects, and the file is
+        /// into at least eight columns in the layout GenerateDropoffNode expects, and the file is
         /// deleted afterwards.
         /// </summary>
         public void ParseArrivals()
@@ -489,7 +480,7 @@ namespace PostinVastaanotto
                 string[] linecontents = Line.Split(';');
                 DataParser.WriteLog("Luodaan saapumisnoodi paketista " + linecontents[1]);
                 // The node is built for every line, but it is appended only when the code is new.
-                XmlNode dropoffNode = GenenerateDropoffNode(linecontents, deliveriesDoc);
+                XmlNode dropoffNode = GenerateDropoffNode(linecontents, deliveriesDoc);
                 if (!processedpackets.Contains("#" + linecontents[1] + "#"))
                 {
                     DataParser.WriteLog("Lisätään paketti saapuneiden listaan");
@@ -584,7 +575,7 @@ namespace PostinVastaanotto
         }
 
         //Generates delivery node from the packetcontent string array
-        private XmlNode GenenerateDropoffNode(string[] columns, XmlDocument doc)
+        private XmlNode GenerateDropoffNode(string[] columns, XmlDocument doc)
         {
             XmlNode dropoffNode = doc.CreateNode(XmlNodeType.Element, "Delivery", null);
             XmlAttribute pNode = doc.CreateAttribute("PackageCode");
@@ -595,7 +586,6 @@ namespace PostinVastaanotto
             dropoffNode.Attributes.Append(cNode);
 
             XmlNode deliveryDateNode = doc.CreateNode(XmlNodeType.Element, "DeliveryDate", null);
-            string receiveDate = columns[0];
             deliveryDateNode.InnerText = columns[0];
             dropoffNode.AppendChild(deliveryDateNode);
             XmlNode deliveryCompanyNode = doc.CreateNode(XmlNodeType.Element, "DeliveryCompany", null);

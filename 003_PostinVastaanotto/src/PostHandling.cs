@@ -54,7 +54,7 @@ namespace PostinVastaanotto
         private TextBox SecondName;
         private Label SecondNameLabel;
         private Button SecondPickedUp;
-        private Button SecondClamCSVButton;
+        private Button SecondClaimedCSVButton;
         private TextBox SecondStartDate;
         private Label SecondStartLabel;
         private TextBox FirstClaimText;
@@ -94,7 +94,7 @@ namespace PostinVastaanotto
             this.FirstCodeCombo = new System.Windows.Forms.ComboBox();
             this.FirstNameLabel = new System.Windows.Forms.Label();
             this.Unclaimed = new System.Windows.Forms.TabPage();
-            this.SecondClamCSVButton = new System.Windows.Forms.Button();
+            this.SecondClaimedCSVButton = new System.Windows.Forms.Button();
             this.SecondStartDate = new System.Windows.Forms.TextBox();
             this.SecondStartLabel = new System.Windows.Forms.Label();
             this.SecondName = new System.Windows.Forms.TextBox();
@@ -292,7 +292,7 @@ namespace PostinVastaanotto
             // 
             // Unclaimed
             // 
-            this.Unclaimed.Controls.Add(this.SecondClamCSVButton);
+            this.Unclaimed.Controls.Add(this.SecondClaimedCSVButton);
             this.Unclaimed.Controls.Add(this.SecondStartDate);
             this.Unclaimed.Controls.Add(this.SecondStartLabel);
             this.Unclaimed.Controls.Add(this.SecondName);
@@ -307,15 +307,15 @@ namespace PostinVastaanotto
             this.Unclaimed.Text = "Hakemattoma";
             this.Unclaimed.UseVisualStyleBackColor = true;
             // 
-            // SecondClamCSVButton
+            // SecondClaimedCSVButton
             // 
-            this.SecondClamCSVButton.Location = new System.Drawing.Point(104, 28);
-            this.SecondClamCSVButton.Name = "SecondClamCSVButton";
-            this.SecondClamCSVButton.Size = new System.Drawing.Size(92, 27);
-            this.SecondClamCSVButton.TabIndex = 20;
-            this.SecondClamCSVButton.Text = "Haetut CSV";
-            this.SecondClamCSVButton.UseVisualStyleBackColor = true;
-            this.SecondClamCSVButton.Click += new System.EventHandler(this.SecondClamCSVButton_Click);
+            this.SecondClaimedCSVButton.Location = new System.Drawing.Point(104, 28);
+            this.SecondClaimedCSVButton.Name = "SecondClaimedCSVButton";
+            this.SecondClaimedCSVButton.Size = new System.Drawing.Size(92, 27);
+            this.SecondClaimedCSVButton.TabIndex = 20;
+            this.SecondClaimedCSVButton.Text = "Haetut CSV";
+            this.SecondClaimedCSVButton.UseVisualStyleBackColor = true;
+            this.SecondClaimedCSVButton.Click += new System.EventHandler(this.SecondClaimedCSVButton_Click);
             // 
             // SecondStartDate
             // 
@@ -787,7 +787,7 @@ namespace PostinVastaanotto
                 string[] args = new string[3];
                 // The claim timestamp uses the 24-hour clock.
                 args[0] = DateTime.Now.ToString("ddMMyyHHmm");
-                args[1] = (this.SecondNotClaimedDataView.SelectedRows[0].Cells[0].Value.ToString());
+                args[1] = this.SecondNotClaimedDataView.SelectedRows[0].Cells[0].Value.ToString();
                 args[2] = this.SecondName.Text;
                 // The three-element array is ordered timestamp, package code, claimer name. Both
                 // claim buttons build it this way.
@@ -802,7 +802,7 @@ namespace PostinVastaanotto
         /// </summary>
         /// <param name="sender">Sender</param>
         /// <param name="e">unused</param>
-        private void SecondClamCSVButton_Click(object sender, EventArgs e)
+        private void SecondClaimedCSVButton_Click(object sender, EventArgs e)
         {
             parser.CreateClaimedCSV(SecondStartDate.Text);
         }

@@ -47,7 +47,7 @@ namespace PostinVastaanotto {
             // The log file is resolved against the current directory, not the executable's folder.
             string path = System.IO.Directory.GetCurrentDirectory();
             path += @"\unclaimed.xml";
-            doc.Load(@path);
+            doc.Load(path);
             string xmlpathnode = "/Root/Delivery[@PackageCode=" + XPathLiteral(code) + "]";
             // Null when no Delivery has this code, and the later AppendChild then throws.
             System.Xml.XmlNode node = doc.SelectSingleNode(xmlpathnode);
@@ -80,7 +80,7 @@ namespace PostinVastaanotto {
 
             node.AppendChild(mailed);
 
-            doc.Save(@path);
+            doc.Save(path);
             
         }
         /// <summary>

@@ -279,11 +279,11 @@ public class PostHandlingTests : IDisposable
         Open();
         answers.SaveAs = Path.Combine(work, "haetut.csv");
         Type("SecondStartDate", DateTime.Today.ToString("d"));
-        Click("SecondClamCSVButton");
+        Click("SecondClaimedCSVButton");
         Assert.Equal(new[] { "Pakettikoodi;Saaja;Kuittaaja;Noutoaika", "A1;Virta Maija;Kalle;1512261030" }, File.ReadAllLines(answers.SaveAs));
 
         Type("SecondStartDate", DateTime.Today.AddDays(-1).ToString("d"));
-        Click("SecondClamCSVButton");
+        Click("SecondClaimedCSVButton");
         Assert.Equal(new[] { "Logitiedosto puuttuu" }, answers.Texts);
     }
 
