@@ -57,20 +57,18 @@ namespace PostinVastaanotto
                 Directory.CreateDirectory(LocalDirectory);
             }
             LocalDirectory += LogFile;
-            XmlNode node;
            
             // An existing log for today is loaded and added to, so several imports on the same day
             // collect into one file.
             if (File.Exists(LocalDirectory))
             {
                 xmlDocTakenList.Load(LocalDirectory);
-                node = xmlDocTakenList.DocumentElement;
             }
             else
             {
                 // A new log gets a "Root" element. The XPath queries and DocumentElement calls
                 // below depend on that root.
-                node = xmlDocTakenList.AppendChild(xmlDocTakenList.CreateElement("Root"));
+                xmlDocTakenList.AppendChild(xmlDocTakenList.CreateElement("Root"));
             }
                 XmlDocument deliveriesDoc = new XmlDocument();
             string deliveriesPath = Directory.GetCurrentDirectory();
@@ -86,7 +84,6 @@ namespace PostinVastaanotto
             {
                 string[] linecontents = Line.Split(';');
                 string packetCode = linecontents[1];
-                XmlNode pickupNode = GeneratePickup(linecontents, xmlDocTakenList);
                 if (deliveriesDoc.DocumentElement == null)
                 {
                     DataParser.WriteLog("Löydetty paketti " + packetCode + ", hakemattomien pakettien listaa ei löytynyt.");
@@ -260,7 +257,6 @@ namespace PostinVastaanotto
             string LogFile = DateTime.Today.ToString("ddMMyy") + "claimed.xml";
             string LocalDirectory = Directory.GetCurrentDirectory();
             LocalDirectory += @"\logs\";
-            XmlNode node;
             if (!Directory.Exists(LocalDirectory))
             {
                 Directory.CreateDirectory(LocalDirectory);
@@ -269,11 +265,10 @@ namespace PostinVastaanotto
             if (File.Exists(LocalDirectory))
             {
                 xmlDocTakenList.Load(LocalDirectory);
-                node = xmlDocTakenList.DocumentElement;
             }
             else
             {
-                node = xmlDocTakenList.AppendChild(xmlDocTakenList.CreateElement("Root"));
+                xmlDocTakenList.AppendChild(xmlDocTakenList.CreateElement("Root"));
             }
             string packetCode;
             XmlDocument xmlDocDeliveryList = new XmlDocument();
@@ -286,7 +281,6 @@ namespace PostinVastaanotto
             //Luetaan rivi ja sen jälkeen luodaan nouto-XML-elementti.
             
             packetCode = columns[1];
-            XmlNode pickupNode = GeneratePickup(columns, xmlDocTakenList);
             if (xmlDocDeliveryList.DocumentElement == null)
             {
                 DataParser.WriteLog("Kirjataan paketti " + packetCode + " noudetuksi, saapuneiden pakettien listaa ei löytynyt.");
@@ -449,16 +443,14 @@ namespace PostinVastaanotto
                 XmlDocument deliveriesDoc = new XmlDocument();
             string deliveriesPath = Directory.GetCurrentDirectory();
             string packetcodePath = deliveriesPath + @"\packetcodes.txt";
-            XmlNode deliveries;
                 deliveriesPath += @"\unclaimed.xml";
                 if (File.Exists(deliveriesPath))
                 {
                     deliveriesDoc.Load(deliveriesPath);
-                    deliveries = deliveriesDoc.DocumentElement;
                 }
                 else
                 {
-                    deliveries = deliveriesDoc.AppendChild(deliveriesDoc.CreateElement("Root"));
+                    deliveriesDoc.AppendChild(deliveriesDoc.CreateElement("Root"));
                 }
             // packetcodes.txt holds every code that was ever added, each wrapped in '#'. A code
             // that shows up again in a later received.csv is skipped, even if it has since been
