@@ -84,12 +84,13 @@ namespace PostinVastaanotto
             {
                 string[] linecontents = Line.Split(';');
                 string packetCode = linecontents[1];
+                string findPath = "/Root/Delivery[@PackageCode=\"" + packetCode + "\"]";
                 if (deliveriesDoc.DocumentElement == null)
                 {
                     DataParser.WriteLog("Löydetty paketti " + packetCode + ", hakemattomien pakettien listaa ei löytynyt.");
                     XmlNode deliveryNode = GenerateDropoffNode(new string[] { DateTime.Now.ToString("ddMMyyHHmm"), packetCode, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, "False" }, xmlDocTakenList);
                     deliveryNode.AppendChild(GeneratePickup(linecontents, xmlDocTakenList));
-                    if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + packetCode + "\"]") == null)
+                    if (xmlDocTakenList.SelectSingleNode(findPath) == null)
                     {
                         DataParser.WriteLog("Lisätään noodi noudettujen pakettien tiedostoon.");
                         xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
@@ -97,7 +98,6 @@ namespace PostinVastaanotto
                     AddClaimedCode(packetCode);
                         continue;
                 }
-                string findPath = "/Root/Delivery[@PackageCode=\"" + packetCode + "\"]";
                 XmlNode packetNode = deliveriesDoc.SelectSingleNode(findPath);
                 if (packetNode == null)
                 {
@@ -281,6 +281,7 @@ namespace PostinVastaanotto
             //Luetaan rivi ja sen jälkeen luodaan nouto-XML-elementti.
             
             packetCode = columns[1];
+            string findPath = "/Root/Delivery[@PackageCode=\"" + packetCode + "\"]";
             if (xmlDocDeliveryList.DocumentElement == null)
             {
                 DataParser.WriteLog("Kirjataan paketti " + packetCode + " noudetuksi, saapuneiden pakettien listaa ei löytynyt.");
@@ -288,7 +289,7 @@ namespace PostinVastaanotto
                 deliveryNode.AppendChild(GeneratePickup(columns, xmlDocTakenList));
                 DataParser.WriteLog("Noodin lisäys kantaan");
                 // A code already in today's log is not added again.
-                if (xmlDocTakenList.SelectSingleNode("/Root/Delivery[@PackageCode=\"" + packetCode + "\"]") == null)
+                if (xmlDocTakenList.SelectSingleNode(findPath) == null)
                     xmlDocTakenList.DocumentElement.AppendChild(deliveryNode);
                 AddClaimedCode(packetCode);
             }
@@ -296,7 +297,6 @@ namespace PostinVastaanotto
             else
             {
 
-                string findPath = "/Root/Delivery[@PackageCode=\"" + packetCode + "\"]";
                 XmlNode packetNode = xmlDocDeliveryList.SelectSingleNode(findPath);
                 if (packetNode == null)
                 {
