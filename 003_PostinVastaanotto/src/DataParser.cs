@@ -477,13 +477,13 @@ namespace PostinVastaanotto
                 {
                     DataParser.WriteLog("Lisätään paketti saapuneiden listaan");
                     deliveriesDoc.DocumentElement.AppendChild(dropoffNode);
-                    // The code is appended to packetcodes.txt right away, and processedpackets is
-                    // read again, so a code repeated within the same CSV is added only once.
+                    // The code is appended to packetcodes.txt right away and to processedpackets,
+                    // so a code repeated within the same CSV is added only once.
                     using (StreamWriter sw = new StreamWriter(packetcodePath, true))
                     {
                         sw.WriteLine("#" + linecontents[1] + "#");
                     }
-                    processedpackets = File.ReadAllLines(packetcodePath, Encoding.Default);
+                    processedpackets = processedpackets.Append("#" + linecontents[1] + "#").ToArray();
                 }
                 
 
